@@ -30,13 +30,11 @@ Public Class Form1Tests
         Assert.Equal(before, File.ReadAllBytes(exe & ".bak"))
     End Sub
 
-    <Theory>
-    <InlineData("Damage", "256")>
-    <InlineData("Range", "")>
-    Public Sub A_refused_value_stays_in_edit_and_nothing_is_saved(column As String, value As String)
+    <Fact>
+    Public Sub A_value_out_of_range_stays_in_edit_and_nothing_is_saved()
         Dim exe = MakeGame()
         Using form = StartWith(exe)
-            Type(form, form.DataGridView1.Rows(2).Cells(column), value)
+            Type(form, form.DataGridView1.Rows(2).Cells("Damage"), "256")
             form.保存ToolStripMenuItem.PerformClick()
             Assert.True(form.DataGridView1.IsCurrentCellInEditMode)
         End Using

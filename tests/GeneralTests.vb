@@ -2,12 +2,12 @@ Public Class GeneralTests
     <Fact>
     Public Sub The_chosen_exe_is_remembered_in_Shift_JIS()
         SettingPath = Path.GetTempFileName()
-        Exepath = "C:\ゲーム\洞窟物語.exe"
+        Exepath = "C:\ゲーム\武器.exe"
         Makesetting()
-        Assert.Equal("[Path]C:\ゲーム\洞窟物語.exe", File.ReadAllText(SettingPath, Text.Encoding.GetEncoding("Shift_JIS")).TrimEnd())
+        Assert.Equal("[Path]C:\ゲーム\武器.exe", Text.Encoding.GetEncoding("Shift_JIS").GetString(File.ReadAllBytes(SettingPath)).TrimEnd())
         Exepath = ""
         Readsetting()
-        Assert.Equal("C:\ゲーム\洞窟物語.exe", Exepath)
+        Assert.Equal("C:\ゲーム\武器.exe", Exepath)
     End Sub
 
     <Fact>
