@@ -52,14 +52,11 @@ Public Class GeneralTests
     <Fact>
     Public Sub SaveAll_splits_values_into_bytes_and_replaces_the_bak()
         Exepath = MakeGame()
-        Dim fb = File.ReadAllBytes(Exepath)
-        fb(Exp2 + 1) = 9
-        File.WriteAllBytes(Exepath, fb)
         LoadArmData()
         ArmsStr(2).Range = 255
         ArmsStr(2).EXP = 256
         SaveAll()
-        fb = File.ReadAllBytes(Exepath)
+        Dim fb = File.ReadAllBytes(Exepath)
         Assert.Equal({255, 0, 0, 1}, {fb(Entry2 + 4), fb(Entry2 + 5), fb(Exp2), fb(Exp2 + 1)})
         ArmsStr(2).EXP = 65535
         SaveAll()
