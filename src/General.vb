@@ -54,12 +54,12 @@ Module General
         Dim StartFlag As Boolean = False, EndFlag As Boolean = False
         Dim buf As String = Nothing
         val = Nothing
-        ' Characters equal to either delimiter never go into either part. "[Path]C:\a" returns
-        ' "Path" with val "C:\a".
+        ' Delimiters never go into the name; after the first Endstr every character goes into val.
+        ' "[Path]C:\a[1]" returns "Path" with val "C:\a[1]".
         For i = 0 To str.Length - 1
-            If str.Substring(i, 1) = StartStr Then
+            If str.Substring(i, 1) = StartStr AndAlso EndFlag = False Then
                 StartFlag = True
-            ElseIf str.Substring(i, 1) = Endstr Then
+            ElseIf str.Substring(i, 1) = Endstr AndAlso EndFlag = False Then
                 EndFlag = True
             Else
                 If EndFlag = True Then
@@ -167,8 +167,11 @@ Module General
         ' exists, that file is used and the .pbm is left alone.
         If IO.File.Exists(tmpfilename) = False Then
             IO.File.Move(filepath, tmpfilename)
-            ArmsImage = CType(CreateImage(tmpfilename), Bitmap)
-            IO.File.Move(tmpfilename, filepath)
+            Try
+                ArmsImage = CType(CreateImage(tmpfilename), Bitmap)
+            Finally
+                IO.File.Move(tmpfilename, filepath)
+            End Try
 
             Return True
         End If
@@ -180,11 +183,16 @@ Module General
     Public Function CreateImage(ByVal fileName As String) As Image
         'FileStreamオブジェクトを作成する
         Dim fs As New System.IO.FileStream(fileName, System.IO.FileMode.Open, System.IO.FileAccess.Read)
-        'Imageオブジェクトを作成する
-        Dim img As Image = Image.FromStream(fs)
-        'FileStreamを閉じる
-        fs.Close()
-        Return img
+        Try
+            'Imageオブジェクトを作成し、FileStreamを閉じても使えるよう複製する
+            Dim src As Image = Image.FromStream(fs)
+            Dim img As Image = New Bitmap(src)
+            src.Dispose()
+            Return img
+        Finally
+            'FileStreamを閉じる
+            fs.Close()
+        End Try
     End Function
 
 End Module

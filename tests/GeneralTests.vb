@@ -2,12 +2,12 @@ Public Class GeneralTests
     <Fact>
     Public Sub The_chosen_exe_is_remembered_in_Shift_JIS()
         SettingPath = Path.GetTempFileName()
-        Exepath = "C:\ゲーム\武器.exe"
+        Exepath = "C:\ゲーム\武器[1].exe"
         Makesetting()
-        Assert.Equal("[Path]C:\ゲーム\武器.exe", Text.Encoding.GetEncoding("Shift_JIS").GetString(File.ReadAllBytes(SettingPath)).TrimEnd())
+        Assert.Equal("[Path]C:\ゲーム\武器[1].exe", Text.Encoding.GetEncoding("Shift_JIS").GetString(File.ReadAllBytes(SettingPath)).TrimEnd())
         Exepath = ""
         Readsetting()
-        Assert.Equal("C:\ゲーム\武器.exe", Exepath)
+        Assert.Equal("C:\ゲーム\武器[1].exe", Exepath)
     End Sub
 
     <Fact>
@@ -33,6 +33,9 @@ Public Class GeneralTests
         Assert.Equal(Color.White.ToArgb, ArmsTile(2).GetPixel(15, 0).ToArgb)
         Assert.Equal(Color.White.ToArgb, ArmsTile(4).GetPixel(0, 0).ToArgb)
         Dim data = Path.Combine(Path.GetDirectoryName(Exepath), "data")
+        Assert.Equal({Path.Combine(data, "ArmsImage.pbm")}, Directory.GetFiles(data))
+        File.WriteAllText(Path.Combine(data, "ArmsImage.pbm"), "damaged")
+        Assert.ThrowsAny(Of ArgumentException)(Sub() Loadall())
         Assert.Equal({Path.Combine(data, "ArmsImage.pbm")}, Directory.GetFiles(data))
     End Sub
 
