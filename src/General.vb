@@ -38,17 +38,17 @@ Module General
     End Sub
     Public Sub Readsetting()
         Dim str As String
-        Dim stw As New System.IO.StreamReader(SettingPath, System.Text.Encoding.GetEncoding("Shift_JIS"))
+        Dim sr As New System.IO.StreamReader(SettingPath, System.Text.Encoding.GetEncoding("Shift_JIS"))
 
-        While stw.EndOfStream = False
-            str = stw.ReadLine()
-            Dim va As Object = Nothing
+        While sr.EndOfStream = False
+            str = sr.ReadLine()
+            Dim va As String = Nothing
             Select Case GetEncStr(str, "[", "]", va)
                 Case "Path"
                     Exepath = va
             End Select
         End While
-        stw.Close()
+        sr.Close()
     End Sub
     Public Function GetEncStr(str As String, StartStr As String, Endstr As String, ByRef val As String) As String
         Dim StartFlag As Boolean = False, EndFlag As Boolean = False
