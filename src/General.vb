@@ -111,26 +111,24 @@ Module General
             fb(tmp) = ArmsStr(i).Damage
             fb(tmp + &H1) = ArmsStr(i).ofHits
 
-            Dim minusOver256pre = ArmsStr(i).Range - 255
-            If minusOver256pre > 0 Then
+            If ArmsStr(i).Range > 255 Then
                 ' Range is stored as a little-endian 16-bit value at +4/+5 and must stay within 0
                 ' to 65535, or the byte assignment overflows. For example, 300 gives a high byte
                 ' of 1 and a low byte of 44.
                 fb(tmp + &H5) = Math.Floor(ArmsStr(i).Range / 256)
                 fb(tmp + &H4) = ArmsStr(i).Range - fb(tmp + &H5) * 256
             Else
-                fb(tmp + &H5) = Nothing
+                fb(tmp + &H5) = 0
                 fb(tmp + &H4) = ArmsStr(i).Range
             End If
             fb(tmp + &H8) = ArmsStr(i).Flags
 
-            minusOver256pre = ArmsStr(i).EXP - 255
             tmp = expoffset + &H4 * i
-            If minusOver256pre > 0 Then
+            If ArmsStr(i).EXP > 255 Then
                 fb(tmp + &H1) = Math.Floor(ArmsStr(i).EXP / 256)
                 fb(tmp) = ArmsStr(i).EXP - fb(tmp + &H1) * 256
             Else
-                fb(tmp + &H1) = Nothing
+                fb(tmp + &H1) = 0
                 fb(tmp) = ArmsStr(i).EXP
             End If
             ' Reloads EXP from the bytes actually written, so memory matches the file.
