@@ -140,18 +140,16 @@ Module General
     End Function
 
     Private Sub TileDivide()
-        Dim cnt As Integer = ArmsTile.Length
-
-        For i = 0 To cnt - 1
+        For i = 0 To ArmsTile.Length - 1
             Dim memimg As New Bitmap(16, 16)
             Dim g As Graphics = Graphics.FromImage(memimg)
             ' Tiles come from the top row, 16 pixels wide each, so tile 3 covers x 48 to 63. The
             ' strip needs 256 pixels of width.
-            Dim gtmp As New Rectangle(i * 16I, 0, 16, 16)
-            Dim frect As New Rectangle(0, 0, 16, 16)
+            Dim srcRect As New Rectangle(i * 16, 0, 16, 16)
+            Dim destRect As New Rectangle(0, 0, 16, 16)
             g.InterpolationMode = Drawing2D.InterpolationMode.NearestNeighbor
             g.Clear(Color.White)
-            g.DrawImage(ArmsImage, frect, gtmp, GraphicsUnit.Pixel)
+            g.DrawImage(ArmsImage, destRect, srcRect, GraphicsUnit.Pixel)
             ' The tile is cloned before memimg is disposed.
             ArmsTile(i) = CType(memimg.Clone, Bitmap)
             g.Dispose()
